@@ -1,0 +1,64 @@
+Imports EasyIni.ConfigFile
+
+Module ValiableAndConstModule
+
+    'ウィンドウモードで起動するか
+    Public WindowMode As Integer
+
+    'ウィンドウモード時のタイトルバーに表示する文字列
+    Public sTitle As String
+
+    '画像保管用ハンドル
+    Public aHndNum(10) As Integer
+
+    '現在の処理番号
+    Public Func As Integer
+
+    'コンフィグ変数
+    Public sConfig As Config
+
+    'フォントハンドル
+    Public hndDrawFont As Integer
+
+    'ゲームコンフィグ
+    Public Structure Config
+        Dim showFPS As Boolean
+        Dim showHit As Boolean
+        Dim ShotButton As Integer
+        Dim LaserButton As Integer
+    End Structure
+
+    'キャラ管理構造体
+    Public Structure MoveInfo
+        Dim VX As Double
+        Dim VY As Double
+    End Structure
+
+    '定数群
+    Public Const SCREEN_X As Integer = 0
+    Public Const SCREEN_Y As Integer = 40
+    Public Const SCREEN_W As Integer = 640
+    Public Const SCREEN_H As Integer = 400
+    ''' <summary>
+    ''' Integer flags, compared against fields such as Sprite.Revise and Out.
+    ''' </summary>
+    Public Const DTRUE As Integer = 1
+    Public Const DFALSE As Integer = 0
+    ''' <summary>
+    ''' State numbers kept in Func.
+    ''' </summary>
+    Public Const FUNC_INIT As Integer = 0
+    Public Const FUNC_TITLE As Integer = 100
+    Public Const FUNC_PLAYINIT As Integer = 200
+    Public Const FUNC_STAGEINIT As Integer = 250
+    Public Const FUNC_MAIN As Integer = 300
+    Public Const FUNC_CLEAR As Integer = 400
+    Public Const FUNC_GAMEOVER As Integer = 500
+    Public Const FUNC_QUIT As Integer = 600
+    Public Const AIM_AIMING As Integer = 0
+    Public Const AIM_RADIAN As Integer = 1
+    '数字系
+    Public Const NUM_WIDTH As Integer = 24
+    Public Const NUM_HEIGHT As Integer = 24
+    Public Const NUMDRAW_WIDTH As Integer = 16
+End Module
