@@ -13,6 +13,7 @@ Public Sub Main()
         Form1.Hide()
 
         oFPS = New FPSControl.FPSCtrl(60, 60)
+        ConfigLoad()
         DxInit()
         Func = 0
 

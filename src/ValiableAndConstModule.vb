@@ -61,4 +61,54 @@ Module ValiableAndConstModule
     Public Const NUM_WIDTH As Integer = 24
     Public Const NUM_HEIGHT As Integer = 24
     Public Const NUMDRAW_WIDTH As Integer = 16
+    ''' <summary>
+    ''' Move types above 10, so that they meet none of the Case 0 to Case 10 of Enemy.
+    ''' </summary>
+    Public Enum MoveType
+        BigZako1 = 11
+        BigZako2 = 12
+        BOSS = 13
+    End Enum
+    Public Enum Diff
+        EASYEST = 0
+        EASY = 1
+        NORMAL = 2
+        HARD = 3
+    End Enum
+    Public Enum EnemyClasses
+        SMALL = 0
+        MIDDLE = 1
+        LARGE = 2
+    End Enum
+    ''' <summary>
+    ''' Image indexes of enemy_LoadImage; BOSS_A + BossKind is boss1 or boss2.
+    ''' </summary>
+    Public Enum EnemyType
+        BIG_ZAKO_S = 3
+        BIG_ZAKO_L = 4
+        BOSS_A = 5
+    End Enum
+    Public Enum BossKind
+        STAGE1 = 0
+        STAGE2 = 1
+    End Enum
+    Public Enum MusicKind
+        MAIN = MUSIC_MAIN1
+        BOSS1 = MUSIC_MAIN2
+        BOSS2 = MUSIC_BOSS
+    End Enum
+    Public Enum SEKind
+        SMALL_EXPLOSION = SE_CRASH1
+        LARGE_EXPLOSION = SE_CRASH2
+    End Enum
+
+    Public Sub ConfigLoad() '設定ファイルを読込む
+        Const vFile As String = "config.ini"
+        WindowMode = CInt(GetValue(vFile, "Window", "WindowMode"))
+        sTitle = GetValue(vFile, "Window", "Title")
+        sConfig.showFPS = IntToBool(CInt(GetValue(vFile, "Config", "ShowFPS")))
+        sConfig.showHit = IntToBool(CInt(GetValue(vFile, "Config", "ShowHit")))
+        sConfig.ShotButton = CInt(GetValue(vFile, "Config", "ShotButton"))
+        sConfig.LaserButton = CInt(GetValue(vFile, "Config", "LaserButton"))
+    End Sub
 End Module
