@@ -58,7 +58,7 @@ Friend Module EnemyModule
         enemy_Move()
         enemy_Draw()
 
-        ' Counts down after a kill during the boss phase, then sets Func to 400.
+        ' Counts down after the boss's kill, then sets Func to 400.
         If vClearTime > 0 Then
             vClearTime -= 1
             If vClearTime <= 0 Then
@@ -264,8 +264,8 @@ Friend Module EnemyModule
 
             enemy_Erase(pEn)
 
-            ' Any kill while the boss flag is set restarts the 180-frame countdown.
-            If vBossEntryFlag = True Then
+            ' The boss's kill starts the 180-frame countdown.
+            If vBossEntryFlag = True And pEn = vBossID Then
                 vClearTime = 180
             End If
 

@@ -9,6 +9,13 @@ Public Class StageTests
         Press(Keys.Z, False)
         Frames(299)
         Assert.True(BossIsEntry())
+        ' A large enemy left over from before the boss falls, and the fight goes on.
+        enemy_Damage(enemy_Create(EnemyType.BIG_ZAKO_S, MoveType.BigZako1, False, 300, 100), 20)
+        For r As Integer = 1 To 180
+            ballet_Clear(True)
+            Frames(1)
+        Next
+        Assert.Equal(FUNC_MAIN, Func)
         enemy_Damage(0, 150)
         ' The boss's first volley is taken away, so that the ship stays whole.
         ballet_Clear(True)
@@ -21,9 +28,9 @@ Public Class StageTests
         Assert.Equal(FUNC_STAGEINIT, Func)
         Assert.Equal(2, background_GetNowStage())
         Assert.Equal(1, background_GetDiff())
-        Assert.Equal(5000 + 5 * 15000, GetStageScore())
+        Assert.Equal(1000 + 5000 + 5 * 15000, GetStageScore())
         Dim vMsg As Object() = Peek(GetType(MessageModule), "oMsg")
-        Assert.Equal({"STAGE 1 CLEAR!", "ONLY LASER BONUS:000000pts.", "SHIELD BONUS:5x15000=075000", "STAGE SCORE:080000pts.", "Let's Try Next Stage!"},
+        Assert.Equal({"STAGE 1 CLEAR!", "ONLY LASER BONUS:000000pts.", "SHIELD BONUS:5x15000=075000", "STAGE SCORE:081000pts.", "Let's Try Next Stage!"},
                      Array.ConvertAll(vMsg.Take(5).ToArray(), Function(o) CStr(Peek(GetType(ClearMessage), "fMsg", o))))
         Assert.False(fighter_GetShotFlag())
 
