@@ -35,6 +35,8 @@ Namespace DxLibDLL
         Private Shared fTitle As String = ""
         Private Shared fClosed As Boolean
         Private Shared fBright As Integer = 255
+        ' What DrawGraph draws images through: no change until SetDrawBright darkens them.
+        Private Shared ReadOnly oBrightness As New ImageAttributes()
         Private Shared oForm As Form
         Private Shared ReadOnly oBack As New Bitmap(SCREEN_W, SCREEN_H)
         Private Shared ReadOnly oScreen As Graphics = Graphics.FromImage(oBack)
@@ -183,15 +185,9 @@ Namespace DxLibDLL
         Public Shared Function DrawGraph(ByVal pX As Integer, ByVal pY As Integer, ByVal pHandle As Integer, ByVal pTrans As Integer) As Integer
             If pHandle < 0 OrElse pHandle >= oGraphs.Count Then Return -1
             Dim vImage As Bitmap = oGraphs(pHandle)
-            Dim vScale As Single = fBright / 255.0F
-            Using vAttr As New ImageAttributes()
-                vAttr.SetColorMatrix(New ColorMatrix(New Single()() {
-                    New Single() {vScale, 0, 0, 0, 0}, New Single() {0, vScale, 0, 0, 0}, New Single() {0, 0, vScale, 0, 0},
-                    New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}}))
-                oScreen.CompositingMode = If(pTrans = 0, Drawing2D.CompositingMode.SourceCopy, Drawing2D.CompositingMode.SourceOver)
-                oScreen.DrawImage(vImage, New Rectangle(pX, pY, vImage.Width, vImage.Height), 0, 0, vImage.Width, vImage.Height, GraphicsUnit.Pixel, vAttr)
-                oScreen.CompositingMode = Drawing2D.CompositingMode.SourceOver
-            End Using
+            oScreen.CompositingMode = If(pTrans = 0, Drawing2D.CompositingMode.SourceCopy, Drawing2D.CompositingMode.SourceOver)
+            oScreen.DrawImage(vImage, New Rectangle(pX, pY, vImage.Width, vImage.Height), 0, 0, vImage.Width, vImage.Height, GraphicsUnit.Pixel, oBrightness)
+            oScreen.CompositingMode = Drawing2D.CompositingMode.SourceOver
             Return 0
         End Function
 
@@ -244,7 +240,11 @@ Namespace DxLibDLL
         ''' 255 draws as is, 0 black; the three are kept as one, as the game sets them.
         ''' </summary>
         Public Shared Function SetDrawBright(ByVal pRed As Integer, ByVal pGreen As Integer, ByVal pBlue As Integer) As Integer
+            Dim vScale As Single = pRed / 255.0F
             fBright = pRed
+            oBrightness.SetColorMatrix(New ColorMatrix(New Single()() {
+                New Single() {vScale, 0, 0, 0, 0}, New Single() {0, vScale, 0, 0, 0}, New Single() {0, 0, vScale, 0, 0},
+                New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}}))
             Return 0
         End Function
 
