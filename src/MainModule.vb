@@ -15,7 +15,7 @@ Public Sub Main()
         oFPS = New FPSControl.FPSCtrl(60, 60)
         ConfigLoad()
         DxInit()
-        Func = 0
+        Func = FUNC_INIT
 
         Do
             ' フレームレート制御
@@ -25,19 +25,19 @@ Public Sub Main()
             Call DxLibDLL.DX.ClearDrawScreen()
 
             Select Case Func
-            Case 600
+            Case FUNC_QUIT
                 Exit Do
-            Case 0
+            Case FUNC_INIT
                 Call ImageLoad()
                 Call GameInit()
                 Call sound_MusicPlay(MUSIC_TITLE)
-                Func = 100
-            Case 100
+                Func = FUNC_TITLE
+            Case FUNC_TITLE
                 Call Title()
-            Case 200
+            Case FUNC_PLAYINIT
                 Call PlayInit()
-                Func = 250
-            Case 250
+                Func = FUNC_STAGEINIT
+            Case FUNC_STAGEINIT
                 Call StageInit()
                 Call sound_MusicStop(MUSIC_TITLE)
                 ' Odd stages play MAIN1 and even stages play MAIN2.
@@ -47,12 +47,12 @@ Public Sub Main()
                     Call sound_MusicPlay(MUSIC_MAIN2)
 
                 End If
-                Func = 300
-            Case 300
+                Func = FUNC_MAIN
+            Case FUNC_MAIN
                 Call GameMain()
-            Case 400
+            Case FUNC_CLEAR
                 Call Clear()
-            Case 500
+            Case FUNC_GAMEOVER
                 Call GameOver()
             End Select
 
@@ -145,7 +145,7 @@ Public Sub Main()
                 'ゲームオーバー曲をならす
                 Call sound_MusicPlay(MUSIC_GAMEOVER)
                 Call scene_SetGameOverTime()
-                Func = 500
+                Func = FUNC_GAMEOVER
             End If
         End If
 
@@ -178,7 +178,7 @@ Public Sub Main()
         ' stage and picks its music.
         Call sound_MusicStop(MUSIC_BOSS)
         Call background_GoNextStage()
-        Func = 250
+        Func = FUNC_STAGEINIT
     End Sub
 
     Public Sub GameOver() 'ゲームオーバー表示を行う

@@ -15,7 +15,7 @@ Public Sub scene_Title()
     Call ImgDraw(0, 40, hndTitle, False)
     ' Start begins a new play through state 200, which creates a new ship.
     If (IntToBool(Stick().Start)) Then
-        Func = 200
+        Func = FUNC_PLAYINIT
     End If
 End Sub
 
@@ -32,7 +32,7 @@ Public Sub scene_GameOver()
     If (vGameOverTime <= 0) Then
         Call sound_MusicStop(MUSIC_GAMEOVER)
         Call sound_MusicPlay(MUSIC_TITLE)
-        Func = 100
+        Func = FUNC_TITLE
     End If
 End Sub
 

@@ -58,11 +58,11 @@ Friend Module EnemyModule
         enemy_Move()
         enemy_Draw()
 
-        ' Counts down after the boss's kill, then sets Func to 400.
+        ' Counts down after the boss's kill, then sets Func to FUNC_CLEAR.
         If vClearTime > 0 Then
             vClearTime -= 1
             If vClearTime <= 0 Then
-                Func = 400
+                Func = FUNC_CLEAR
             End If
         End If
 
