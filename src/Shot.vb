@@ -21,7 +21,7 @@ Public Class Shot
         vVX = dCos(pAngle) * SPEED
         vVY = dSin(pAngle) * SPEED
         fAP = vAP(pType)
-        Revise = 0
+        Revise = DFALSE
     End Sub
 
     Public Sub MoveEx() '速度に従って移動する

@@ -55,7 +55,7 @@ Public Sub shot_Move()
             Call oShot(vID).MoveEx
             ' A shot is released on the frame it goes off screen, so it is never drawn in that
             ' position.
-            If (oShot(vID).Out = 1) Then
+            If (oShot(vID).Out = DTRUE) Then
                 Call shot_Erase(vID)
             End If
         End If

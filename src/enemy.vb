@@ -111,7 +111,7 @@ Public Class Enemy
 
         fCanShot = pCanShot
         fKill = False
-        Revise = BooltoInt(False)
+        Revise = DFALSE
 
     End Sub
 

@@ -190,7 +190,7 @@ Friend Module EnemyModule
         For ii As Integer = 0 To ENEMIES_MAX - 1
             If enemy_Exists(ii) = True Then
                 oEnemy(ii).MoveMain()
-                If oEnemy(ii).Out = 1 Then
+                If oEnemy(ii).Out = DTRUE Then
                     enemy_Erase(ii)
                 End If
             End If

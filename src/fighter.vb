@@ -21,7 +21,7 @@ Public Class Fighter
         fTime = 0
         fInvisible = 0
         fKill = False
-        Revise = 1
+        Revise = DTRUE
     End Sub
 
     Public Sub MoveEx()
