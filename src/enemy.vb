@@ -404,8 +404,8 @@ Public Class Enemy
 
     Public Sub Attack_Aiming()
 
-        ' Angle is left as Nothing; type 0 bullets get their direction inside ballet_Create.
-        ballet_Create(X + Width / 2, Y + Height / 2, 0, Nothing, True)
+        ' Angle is left as Nothing; AIM_AIMING bullets get their direction inside the Ballet.
+        ballet_Create(X + Width / 2, Y + Height / 2, AIM_AIMING, Nothing, True)
 
     End Sub
 
@@ -419,14 +419,14 @@ Public Class Enemy
         ' 0.785 is about PI/4.
         vShift = RandAng(0.785) 'PI / 4 0~(PI/4)ラジアンの範囲でランダム
 
-        ' Class 2 passes False as the last flag; every other class passes True.
-        If EnemyClass = 2 Then
+        ' The large class passes False as the last flag; every other class passes True.
+        If EnemyClass = EnemyClasses.LARGE Then
             vFlag = False
         Else
             vFlag = True
         End If
 
-        ballet_Create(X + Width / 2, Y + Height / 2, 1, vRad + vShift, vFlag)
+        ballet_Create(X + Width / 2, Y + Height / 2, AIM_RADIAN, vRad + vShift, vFlag)
 
     End Sub
 
@@ -446,7 +446,7 @@ Public Class Enemy
             vAng = vAng + (Int(pWay / 2)) * pAng
         End If
 
-        If EnemyClass = 2 Then
+        If EnemyClass = EnemyClasses.LARGE Then
             vShift = False
         Else
             vShift = True
@@ -454,7 +454,7 @@ Public Class Enemy
 
         For i As Integer = 0 To pWay - 1
             vRad = AngleToRadian(vAng - pAng * i)
-            ballet_Create(X + Width / 2, Y + Height / 2, 1, vRad, vShift)
+            ballet_Create(X + Width / 2, Y + Height / 2, AIM_RADIAN, vRad, vShift)
         Next
 
     End Sub
@@ -472,7 +472,7 @@ Public Class Enemy
 
         vPitch = PI / 8
         vRad = vUzuBaseRad + vPitch * vUzuCnt
-        ballet_Create(X + Width / 2, Y + Height / 2, 1, vRad, True)
+        ballet_Create(X + Width / 2, Y + Height / 2, AIM_RADIAN, vRad, True)
         vUzuCnt = (vUzuCnt + 1) Mod 16
 
     End Sub

@@ -246,7 +246,7 @@ Friend Module EnemyModule
         ' Class and position are read before enemy_Erase, because the getters return -1 once the
         ' slot is empty.
         If oEnemy(pEn).IsKill = True Then
-            If enemy_GetClass(pEn) <= 1 Then
+            If enemy_GetClass(pEn) <= EnemyClasses.MIDDLE Then
                 sound_SEPlay(SEKind.SMALL_EXPLOSION)
             Else
                 sound_SEPlay(SEKind.LARGE_EXPLOSION)

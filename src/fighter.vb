@@ -73,7 +73,7 @@ Public Class Fighter
         'レーザー
         If IntToBool(vPad.GetTrig(sConfig.LaserButton)) AndAlso ChargeLev() > 0 Then
             'ChargeLev 0:なし 1:小　2:中　3:大
-            sound_SEPlay(4)
+            sound_SEPlay(SE_LASER)
             fLaserFlag = True
             laser_Create(ChargeLev())
             ResetCharge()
@@ -96,7 +96,7 @@ Public Class Fighter
     Public Sub FireShot()
 
         fShotFlag = True
-        sound_SEPlay(3)
+        sound_SEPlay(SE_SHOT)
         For ii As Integer = 0 To 2
             shot_Create(ii)
         Next
