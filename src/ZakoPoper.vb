@@ -23,7 +23,7 @@ Public Class ZakoPoper
         diffTbl = New Integer() {0, 3, 1, 2, 5, 4}
 
         '自分のモードから抽選レンジを生成
-        Select Case CInt(background_GetDiff())
+        Select Case background_GetDiff()
             ' A difficulty below 0 matches no case and leaves diff at 0.
             Case 0
                 diff = 1

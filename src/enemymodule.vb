@@ -104,7 +104,7 @@ Friend Module EnemyModule
         Dim vRand As Integer
         Dim vPopMax As Integer
 
-        Select Case CInt(background_GetDiff())
+        Select Case background_GetDiff()
             Case Diff.EASYEST
                 vPopMax = 0
 
