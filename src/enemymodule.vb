@@ -234,10 +234,9 @@ Friend Module EnemyModule
 
     Public Sub enemy_Damage(pEn As Integer, pDam As Integer)
 
-        ' Both tables are indexed by enemy class 0 to 2: particles 50, 100, 300 and score 100,
-        ' 1000, 5000. They reuse the constants' numeric values.
-        Dim vPerticles() As Integer = New Integer() {POPERS_MAX, ENEMIES_MAX, 300}
-        Dim vScore() As Integer = New Integer() {ENEMIES_MAX, 1000, 5000}
+        ' Particles and score by enemy class, 0 to 2.
+        Dim vPerticles() As Integer = New Integer() {50, 100, 300}
+        Dim vScore() As Integer = New Integer() {100, 1000, 5000}
         Dim vX As Integer
         Dim vY As Integer
 
