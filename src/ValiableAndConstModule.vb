@@ -92,11 +92,6 @@ Module ValiableAndConstModule
         STAGE1 = 0
         STAGE2 = 1
     End Enum
-    Public Enum MusicKind
-        MAIN = MUSIC_MAIN1
-        BOSS1 = MUSIC_MAIN2
-        BOSS2 = MUSIC_BOSS
-    End Enum
     Public Enum SEKind
         SMALL_EXPLOSION = SE_CRASH1
         LARGE_EXPLOSION = SE_CRASH2

@@ -151,9 +151,9 @@ Friend Module EnemyModule
         Dim vBY() As Double = New Double() {250, 165}
         Dim vKind As Integer
 
-        sound_MusicStop(MusicKind.MAIN)
-        sound_MusicStop(MusicKind.BOSS1)
-        sound_MusicPlay(MusicKind.BOSS2)
+        sound_MusicStop(MUSIC_MAIN1)
+        sound_MusicStop(MUSIC_MAIN2)
+        sound_MusicPlay(MUSIC_BOSS)
 
         If background_GetNowStage() Mod 2 <> 0 Then
             vKind = BossKind.STAGE1
