@@ -94,7 +94,7 @@ Public Sub Main()
         Call background_LoadImage()
         Call fighter_LoadImageHP()
 
-        Call DxLibDLL.DX.LoadDivGraph("m\num-cap.png", 10, 10, 1, 24, 24, aHndNum)
+        Call DxLibDLL.DX.LoadDivGraph("m\num-cap.png", 10, 10, 1, NUM_WIDTH, NUM_HEIGHT, aHndNum)
 
     End Sub
 

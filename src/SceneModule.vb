@@ -12,7 +12,7 @@ Public Sub scene_LoadImage()
 End Sub
 
 Public Sub scene_Title()
-    Call ImgDraw(0, 40, hndTitle, False)
+    Call ImgDraw(SCREEN_X, SCREEN_Y, hndTitle, False)
     ' Start begins a new play through state 200, which creates a new ship.
     If (IntToBool(Stick().Start)) Then
         Func = FUNC_PLAYINIT
@@ -26,7 +26,7 @@ Public Sub scene_SetGameOverTime()
 End Sub
 
 Public Sub scene_GameOver()
-    Call ImgDraw(0, 40, hndGameOver, False)
+    Call ImgDraw(SCREEN_X, SCREEN_Y, hndGameOver, False)
     Call score_DrawScore_New() 'スコアを表示
     vGameOverTime -= 1
     If (vGameOverTime <= 0) Then
