@@ -16,7 +16,7 @@ Private oMsg(MSGS_MAX) As ClearMessage
 ''' </summary>
 Public Sub msg_CreateMessage(ByVal pBonus1 As Integer, ByVal pBonus2 As Integer, ByVal pShield As Integer, ByVal pStgScore As Long)
     Dim vMessage() As String
-    Dim vX As Integer
+    Dim vRowY As Integer
     Dim vY As Integer
     Dim r As Integer
     Dim vTotal As Long
@@ -33,10 +33,10 @@ Public Sub msg_CreateMessage(ByVal pBonus1 As Integer, ByVal pBonus2 As Integer,
     vY = 180
     For r = 0 To 4
         ' The rows sit 30 px apart starting at 180: 180, 210, 240, 270 and 300.
-        vX = vY + r * 30
+        vRowY = vY + r * 30
         vMsgID = msg_GetMsgID()
         If (vMsgID <> -1) Then
-            oMsg(vMsgID) = New ClearMessage(vX, vMessage(r))
+            oMsg(vMsgID) = New ClearMessage(vRowY, vMessage(r))
         End If
     Next
 End Sub
