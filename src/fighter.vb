@@ -5,7 +5,7 @@ Public Class Fighter
     Private fCharge As Integer
     Private fTime As Integer        '時間
     Private fKill As Boolean        '死亡フラグ
-    Private fInvisible As Integer   '無敵時間
+    Private fInvinsible As Integer   '無敵時間
     Private fShotFlag As Boolean    '弾を打ったフラグ
     Private fLaserFlag As Boolean
 
@@ -19,7 +19,7 @@ Public Class Fighter
         fHP = 5
         fCharge = 0
         fTime = 0
-        fInvisible = 0
+        fInvinsible = 0
         fKill = False
         Revise = DTRUE
     End Sub
@@ -87,8 +87,8 @@ Public Class Fighter
         ' Keeps fTime in 0 to 99998. The wrap restarts the RAPID cadence from zero.
         fTime = (fTime + 1) Mod 99999
 
-        If fInvisible > 0 Then
-            fInvisible -= 1
+        If fInvinsible > 0 Then
+            fInvinsible -= 1
         End If
 
     End Sub
@@ -122,7 +122,7 @@ Public Class Fighter
 
     Public Sub Damage()
 
-        ' Invincibility is not checked here; a hit during fInvisible still costs HP unless the
+        ' Invincibility is not checked here; a hit during fInvinsible still costs HP unless the
         ' caller checks IsInvinsible first.
         fHP -= 1
 
@@ -132,7 +132,7 @@ Public Class Fighter
         End If
 
         'ダメージ受けてなおかつ生きてたら無敵状態になる
-        fInvisible = 60
+        fInvinsible = 60
 
     End Sub
 
@@ -150,7 +150,7 @@ Public Class Fighter
 
     Public ReadOnly Property IsInvinsible As Boolean
         Get
-            If fInvisible > 0 Then
+            If fInvinsible > 0 Then
                 Return True
             Else
                 Return False
