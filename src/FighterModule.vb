@@ -199,8 +199,8 @@ Public Sub fighter_DrawGadge() 'チャージゲージを表示する
     Dim clrBlue As UInteger
     Dim ssX As Integer
     Dim ssY As Integer
-    Dim ssW As Integer
-    Dim ssH As Integer
+    Dim ssX2 As Integer
+    Dim ssY2 As Integer
     Dim ssVal As Integer
     Dim ssLev As Integer
     
@@ -209,10 +209,9 @@ Public Sub fighter_DrawGadge() 'チャージゲージを表示する
     
     ssX = 15
     ssY = 447
-    ssW = 280
-    ssH = 457
-    ' BoxDraw takes corner coordinates, so ssW and ssH are the right and bottom edges, not sizes.
-    Call BoxDraw(ssX, ssY, ssW, ssH, clrWhite, 1)
+    ssX2 = 280
+    ssY2 = 457
+    Call BoxDraw(ssX, ssY, ssX2, ssY2, clrWhite, 1)
     If (fighter_Exists()) Then
         ssVal = oFighter.Charge
         ssLev = oFighter.ChargeLev
@@ -222,8 +221,8 @@ Public Sub fighter_DrawGadge() 'チャージゲージを表示する
     End If
     ' A charge of 1000 reaches the frame's right edge at 280. For example, a charge of 500 ends
     ' the fill at x 140.
-    ssW = CInt(ssVal / 1000 * 280)
-    Call BoxDraw(ssX, ssY, ssW, ssH, clrBlue, 1)
+    ssX2 = CInt(ssVal / 1000 * 280)
+    Call BoxDraw(ssX, ssY, ssX2, ssY2, clrBlue, 1)
     '-レベル表示
     Call NumDraw(285, 440, ssLev, 1)
 End Sub
