@@ -36,13 +36,13 @@ Public Class ZakoPoper
         End Select
 
         '登場する敵を決定する
-        Dim tmp As Integer = diffTbl(Rnd(diff))
+        Dim vPattern As Integer = diffTbl(Rnd(diff))
 
         'タイプ・動き方を決定
-        fType = [type](tmp)
+        fType = [type](vPattern)
         ' Indexes 0 to 2 give type 0, 3 and 4 give type 1, and 5 gives type 2. Move equals the
         ' index.
-        fMove = move(tmp)
+        fMove = move(vPattern)
 
         '基準座標を決める
         If fMove = 1 Then
